@@ -16,10 +16,10 @@ pids=()
 trap 'kill "${pids[@]}" 2>/dev/null; wait' EXIT
 trap 'exit 0' INT TERM
 
-if ! mariadb-admin ping --silent 2>/dev/null; then
+if ! mariadb-admin ping --silent >/dev/null 2>&1; then
     mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
     mariadbd --user=mysql & pids+=($!)
-    until mariadb-admin ping --silent 2>/dev/null; do sleep 1; done
+    until mariadb-admin ping --silent >/dev/null 2>&1; do sleep 1; done
 fi
 mariadb -e "CREATE DATABASE IF NOT EXISTS lab;
     CREATE USER IF NOT EXISTS 'lab'@'localhost' IDENTIFIED BY 'lab';
