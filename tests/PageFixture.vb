@@ -54,10 +54,10 @@ Public Class PageFixture
         Return New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False, .CookieContainer = New CookieContainer}) With {.BaseAddress = New Uri(BaseUrl)}
     End Function
 
-    ''' <summary>Signs in through the stand-in and returns the page at PageUrl.</summary>
-    Public Shared Function SignedInGet(ByVal PageUrl As String, Optional ByVal UserCode As String = "TU1", Optional ByVal HoCode As String = "TH1") As HttpResponseMessage
-        Dim client As HttpClient = NewClient()
-        Dim signIn As HttpResponseMessage = client.GetAsync("/Login.aspx?UserCode=" & UserCode & "&HoCode=" & HoCode & "&ReturnUrl=" & Uri.EscapeDataString(PageUrl)).Result
+    ''' <summary>Signs in as TU1 of TH1 through the stand-in and returns the page at PageUrl, in a new browser or the one given.</summary>
+    Public Shared Function SignedInGet(ByVal PageUrl As String, Optional ByVal client As HttpClient = Nothing) As HttpResponseMessage
+        If client Is Nothing Then client = NewClient()
+        Dim signIn As HttpResponseMessage = client.GetAsync("/Login.aspx?UserCode=TU1&HoCode=TH1&ReturnUrl=" & Uri.EscapeDataString(PageUrl)).Result
         Return client.GetAsync(signIn.Headers.Location).Result
     End Function
 

@@ -19,8 +19,7 @@ Public Class PageTests
             Dim first As HttpResponseMessage = client.GetAsync(PagePath & "?Page=x").Result
             Assert.Equal(HttpStatusCode.Found, first.StatusCode)
             Assert.Equal("/Login.aspx", first.Headers.Location.OriginalString)
-            Dim signIn As HttpResponseMessage = client.GetAsync("/Login.aspx?UserCode=TU1&HoCode=TH1&ReturnUrl=" & Uri.EscapeDataString(PagePath & "?Page=x")).Result
-            Assert.Equal(HttpStatusCode.OK, client.GetAsync(signIn.Headers.Location).Result.StatusCode)
+            Assert.Equal(HttpStatusCode.OK, PageFixture.SignedInGet(PagePath & "?Page=x", client).StatusCode)
         End Using
     End Sub
 
