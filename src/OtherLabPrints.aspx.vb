@@ -73,6 +73,8 @@ Partial Class LAB_OtherLabPrints
                 If _foundRows.Count > 0 Then
                     _dt = _foundRows.CopyToDataTable
                 End If
+            Else
+                _dt = _DtTemp
             End If
 
             If _dt.Rows.Count > 0 Then

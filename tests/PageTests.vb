@@ -23,9 +23,11 @@ Public Class PageTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub PendingRequisitionsPrintsTheHospitalsPendingSamplesByStation()
-        Dim html As String = Body(PageFixture.SignedInGet(PagePath & "?Page=pendingrequesitions&NS='NS1','NS2'"))
+    <Theory>
+    <InlineData("'NS1','NS2'")>
+    <InlineData("")>
+    Public Sub PendingRequisitionsPrintsTheHospitalsPendingSamplesByStation(ByVal ns As String)
+        Dim html As String = Body(PageFixture.SignedInGet(PagePath & "?Page=pendingrequesitions&NS=" & ns))
         Assert.Contains("Test Hospital One", html)
         Assert.Contains("1 Test Street", html)
         Assert.Contains(DateTime.Now.ToString("dd/MM/yyyy"), html)
@@ -38,7 +40,6 @@ Public Class PageTests
     End Sub
 
     <Theory>
-    <InlineData("")>
     <InlineData("'NS3'")>
     Public Sub PendingRequisitionsWithoutPendingRowsShowsNoData(ByVal ns As String)
         Dim html As String = Body(PageFixture.SignedInGet(PagePath & "?Page=PendingRequesitions&NS=" & ns))
