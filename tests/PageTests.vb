@@ -39,10 +39,9 @@ Public Class PageTests
         Assert.Equal({"Ward One", "1 TP3 ", "2 TP2 02/01/2026 08:00 AM", "3 TP1 02/01/2026 10:00 AM", "Ward Two", "1 TP5 02/01/2026 09:00 AM"}, lines)
     End Sub
 
-    <Theory>
-    <InlineData("'NS3'")>
-    Public Sub PendingRequisitionsWithoutPendingRowsShowsNoData(ByVal ns As String)
-        Dim html As String = Body(PageFixture.SignedInGet(PagePath & "?Page=PendingRequesitions&NS=" & ns))
+    <Fact>
+    Public Sub PendingRequisitionsWithoutPendingRowsShowsNoData()
+        Dim html As String = Body(PageFixture.SignedInGet(PagePath & "?Page=PendingRequesitions&NS='NS3'"))
         Assert.Contains("<div>---No Data Found--</div>", html)
         Assert.DoesNotContain("Nursing Station", html)
     End Sub
